@@ -566,7 +566,6 @@ Public Class FormMain
     ''' </summary>
     Private Sub Write()
         Dim spIndex As Integer = 0
-        Dim parIndex As Integer = 0
         Dim i As Integer
         Dim par As Parameter
         Dim sp As SetPoint
@@ -584,7 +583,7 @@ Public Class FormMain
                         If CType(ActDevice, DeviceFamily2).Configuration(i) <> myModbus.GetWordModbus(par.ModbusAddress) Then
                             If myModbus.WriteParameter(i, CType(ActDevice, DeviceFamily2).Configuration(i)) Then
                                 'Write done
-                                ParLabels(parIndex).BackColor = Color.Lime
+                                ParLabels(i).BackColor = Color.Lime
                                 Me.Refresh()
                             Else
                                 If MsgBox(My.Resources.Messages.ErrorWritingParameter & " " & par.Name & "." & vbCrLf & _
@@ -602,7 +601,7 @@ Public Class FormMain
                         If CType(ActDevice, DeviceFamily1).Configuration(i) <> myModbus.GetWordModbus(par.ModbusAddress) Then
                             If myModbus.WriteParameter(i, CType(ActDevice, DeviceFamily1).Configuration(i)) Then
                                 'Write done
-                                ParLabels(parIndex).BackColor = Color.Lime
+                                ParLabels(i).BackColor = Color.Lime
                                 Me.Refresh()
                             Else
                                 If MsgBox(My.Resources.Messages.ErrorWritingParameter & " " & par.Name & "." & vbCrLf & _
@@ -616,9 +615,6 @@ Public Class FormMain
                         End If
                     End If
 NextPar:
-                    ' Advances for every defined parameter, including read-only ones skipped
-                    ' through NextPar.
-                    parIndex = parIndex + 1
                 End If
             Next
 
@@ -663,6 +659,38 @@ NextPar:
         End If
 
         LblStatus.Text = My.Resources.Messages.Status_colon_SuccessfulWrite
+    End Sub
+
+    ''' <summary>
+    ''' The mirror of Write: takes the words of the defined parameters and of every set point from
+    ''' the device into the configuration.
+    ''' </summary>
+    Private Sub Read()
+        Dim conf As Configuration = Nothing
+        Dim i As Integer
+        Dim par As Parameter
+
+        LblStatus.Text = My.Resources.Messages.ReadingSlave & " " & Settings.Instance.ID
+        LblStatus.Refresh()
+
+        If TypeOf ActDevice Is DeviceFamily2 Then
+            conf = DirectCast(ActDevice, DeviceFamily2).Configuration
+        ElseIf TypeOf ActDevice Is DeviceFamily1 Then
+            conf = DirectCast(ActDevice, DeviceFamily1).Configuration
+        End If
+
+        If myModbus.ReadParameters AndAlso myModbus.ReadSetPoints Then
+            For i = 0 To ActDevice.Parameters.Count - 1
+                par = ActDevice.Parameters(i)
+                If par.Type <> Parameter.ParType.Undefined Then conf(i) = myModbus.GetWordModbus(par.ModbusAddress)
+            Next
+            For i = 0 To ActDevice.SetPoints.Count - 1
+                conf.SetPoints(i) = myModbus.GetWordModbus(DirectCast(ActDevice.SetPoints(i), SetPoint).ModbusAddress)
+            Next
+            LblStatus.Text = My.Resources.Messages.Status_colon_SuccessfulRead
+        Else
+            LblStatus.Text = My.Resources.Messages.Status_colon_ReadError
+        End If
     End Sub
 
     ''' <summary>
@@ -1043,7 +1071,7 @@ NextPar:
 
         For i As Integer = 0 To SP_Labels.Length - 1
             'Remove the background color only if visible
-            If DirectCast(ActDevice.SetPoints(SP_Labels(i).Tag), SetPoint).Visible = True Then
+            If DirectCast(ActDevice.SetPoints(SP_Text(i).Tag), SetPoint).Visible = True Then
                 SP_Labels(i).BackColor = LblPar01.BackColor
             Else : Exit For
             End If
@@ -1358,6 +1386,33 @@ NextPar:
             ToolStripComboBaudRate.Enabled = False
             Settings.Instance.AutoBaudRate = True
         End If
+    End Sub
+
+    Private Sub ParCombo_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        StoreParameter(sender)
+    End Sub
+
+    Private Sub ParText_Validating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs)
+        StoreParameter(sender)
+    End Sub
+
+    ''' <summary>
+    ''' Stores what the family's validation makes of the edited text, then RefreshData shows the
+    ''' stored value. While continuous reading is on, the parameter is offered for writing at once.
+    ''' </summary>
+    Private Sub StoreParameter(ByVal ctrl As Control)
+        Dim index As Integer = ctrl.Tag
+        Dim par As Parameter = ActDevice.Parameters(index)
+
+        If doingRefresh Then Exit Sub
+        If TypeOf ActDevice Is DeviceFamily2 Then
+            DirectCast(ActDevice, DeviceFamily2).Configuration(index) = DirectCast(ActDevice, DeviceFamily2).ValidatePar(par, ctrl.Text, DirectCast(ActDevice, DeviceFamily2).Configuration(index))
+        ElseIf TypeOf ActDevice Is DeviceFamily1 Then
+            DirectCast(ActDevice, DeviceFamily1).Configuration(index) = DirectCast(ActDevice, DeviceFamily1).ValidatePar(par, ctrl.Text)
+        End If
+
+        RefreshData()
+        If ChkReadProc.Checked Then ManageWriteOnly(index)
     End Sub
 
     ''' <summary>
