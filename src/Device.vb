@@ -86,16 +86,12 @@ Public Class Device
     End Function
 
     ''' <summary>
-    ''' Parses text in the current culture into a raw word with the given decimals. False when the
-    ''' text is not a number.
+    ''' Parses text in the current culture into a raw word with the given decimals, not yet limited
+    ''' to 16 bits. False when the text is not a number.
     ''' </summary>
-    Protected Shared Function ParseWord(ByVal text As String, ByVal decimals As Integer, ByRef word As Integer) As Boolean
-        Dim value As Double
-
-        If Not Double.TryParse(text, Globalization.NumberStyles.Float, Globalization.CultureInfo.CurrentCulture, value) Then Return False
-        value = Math.Round(value * 10 ^ decimals)
-        If value < Short.MinValue OrElse value > Short.MaxValue Then Return False
-        word = CInt(value)
+    Protected Shared Function ParseWord(ByVal text As String, ByVal decimals As Integer, ByRef word As Double) As Boolean
+        If Not Double.TryParse(text, Globalization.NumberStyles.Float, Globalization.CultureInfo.CurrentCulture, word) Then Return False
+        word = Math.Round(word * 10 ^ decimals)
         Return True
     End Function
 

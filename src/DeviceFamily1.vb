@@ -35,7 +35,7 @@ Public Class DeviceFamily1
     End Function
 
     Private Shared Function Clamp(ByVal text As String, ByVal decimals As Integer, ByVal min As Integer, ByVal max As Integer) As Short
-        Dim word As Integer = 0
+        Dim word As Double = 0
 
         ParseWord(text, decimals, word)
         Return CShort(Math.Min(Math.Max(word, min), max))

@@ -40,7 +40,7 @@ Public Class DeviceFamily2
     End Function
 
     Private Shared Function InRange(ByVal text As String, ByVal decimals As Integer, ByVal min As Integer, ByVal max As Integer, ByVal current As Short) As Short
-        Dim word As Integer
+        Dim word As Double
 
         If ParseWord(text, decimals, word) AndAlso word >= min AndAlso word <= max Then Return CShort(word)
         Return current

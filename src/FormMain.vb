@@ -511,6 +511,15 @@ Public Class FormMain
         Me.Refresh()
     End Sub
 
+    ''' <summary>
+    ''' Mono's Refresh repaints only the direct children; the groups whose Paint recomputes the
+    ''' title sit deeper, inside SplitContainer1.
+    ''' </summary>
+    Public Overrides Sub Refresh()
+        MyBase.Refresh()
+        GroupDevice.Refresh()
+    End Sub
+
     Private Sub BindTooltip(ByVal control As Control, ByVal indPar As Integer)
         ' Parameters beyond the end of ToolTips get no tooltip. ToolTips is matched to parameters
         ' by position.

@@ -5,7 +5,7 @@
 # Usage (from the folder where the program starts):
 #   stubs/instrument.sh <COM number> <slave id> [baud] [address=value ...]
 # Lines "address=value" typed on its standard input set words while it runs. Ctrl-C, EOF or
-# kill stops it. The program must run with MONO_CONFIG=<this folder>/mono-pty.config.
+# kill stops it. The program must run with MONO_CONFIG=$(stubs/mono-pty.sh).
 
 # Words when none are given: the ID words of src/Devices/Sample1.dv1.
 ID_WORDS="0=101 1=1"
@@ -27,10 +27,7 @@ if [ ! -f "$OUT/ModbusSlave.exe" ]; then
     dotnet build "$STUBS/ModbusSlave/ModbusSlave.vbproj" -c Release -o "$OUT" >&2 || exit 1
 fi
 
-# Mono's SerialPort fails on a pty when it sets RTS; mapping set_signal to getpid lets it pass.
-export MONO_CONFIG=$STUBS/mono-pty.config
-# The entry goes first, ahead of the system's own MonoPosixHelper map.
-sed 's|<configuration>|&\n\t<dllmap dll="MonoPosixHelper"><dllentry dll="libc.so.6" name="set_signal" target="getpid"/></dllmap>|' /etc/mono/config > "$MONO_CONFIG"
+export MONO_CONFIG=$(bash "$STUBS/mono-pty.sh")
 
 TMP=$(mktemp -d)
 cleanup() {

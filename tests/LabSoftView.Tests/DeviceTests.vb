@@ -64,7 +64,7 @@ Public Class DeviceTests
 
     <Fact()> Public Sub Family2KeepsCodeAndDecimalsAndRejectsToCurrent()
         Dim dev As DeviceFamily2 = Device.LoadDevice("Sample2")
-        Dim sp As SetPoint = dev.SetPoints(1)
+        Dim sp As SetPoint = dev.SetPoints(2)
 
         Assert.Equal("Analog", dev.FormatPar(dev.Parameters(5), 4))
         Assert.Equal(4S, dev.ValidatePar(dev.Parameters(5), "Analog", 1))
