@@ -12,6 +12,8 @@ Public Class Device
     ''' <summary>Matched to Parameters by position.</summary>
     Public ToolTips As New List(Of Tooltip)
     Public IdWords As New List(Of IdWord)
+    ''' <summary>The words being edited, one per parameter and per set point.</summary>
+    <XmlIgnore()> Public Configuration As Configuration
 
     Public ReadOnly Property VisibleParameters() As Integer
         Get
@@ -35,12 +37,11 @@ Public Class Device
 
         If System.IO.File.Exists(file) Then
             dev = ReadFile(file, GetType(DeviceFamily1))
-            DirectCast(dev, DeviceFamily1).Configuration = conf
         ElseIf System.IO.File.Exists(System.IO.Path.ChangeExtension(file, ".dv2")) Then
             dev = ReadFile(System.IO.Path.ChangeExtension(file, ".dv2"), GetType(DeviceFamily2))
-            DirectCast(dev, DeviceFamily2).Configuration = conf
         End If
 
+        dev.Configuration = conf
         conf.DeviceName = name
         For Each par As Parameter In dev.Parameters
             conf.ParameterWords.Add(par.DefaultValue)
@@ -56,12 +57,8 @@ Public Class Device
     ''' </summary>
     Public Shared Function LoadDevice(ByVal conf As Configuration) As Device
         Dim dev As Device = LoadDevice(conf.DeviceName)
-        Dim target As Configuration = Nothing
+        Dim target As Configuration = dev.Configuration
         Dim i As Integer
-
-        If TypeOf dev Is DeviceFamily1 Then target = DirectCast(dev, DeviceFamily1).Configuration
-        If TypeOf dev Is DeviceFamily2 Then target = DirectCast(dev, DeviceFamily2).Configuration
-        If target Is Nothing Then Return dev
 
         For i = 0 To Math.Min(conf.ParameterWords.Count, target.ParameterWords.Count) - 1
             target.ParameterWords(i) = conf.ParameterWords(i)

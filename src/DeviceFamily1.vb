@@ -1,13 +1,9 @@
-Imports System.Xml.Serialization
-
 ''' <summary>
 ''' Devices of family 1 (.dv1): a list parameter keeps the item's index; numbers are whole; set
 ''' points and processes share one fixed format with one decimal, and set points can only clamp.
 ''' </summary>
 Public Class DeviceFamily1
     Inherits Device
-
-    <XmlIgnore()> Public Configuration As Configuration
 
     Private Const FixedDecimals As Integer = 1
 

@@ -1,13 +1,9 @@
-Imports System.Xml.Serialization
-
 ''' <summary>
 ''' Devices of family 2 (.dv2): a list parameter keeps the item's code; every parameter, set point
 ''' and process has its own decimals; text that is not a number in range keeps the current value.
 ''' </summary>
 Public Class DeviceFamily2
     Inherits Device
-
-    <XmlIgnore()> Public Configuration As Configuration
 
     Public Function FormatPar(ByVal par As Parameter, ByVal value As Short) As String
         If par.IsList Then

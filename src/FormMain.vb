@@ -675,18 +675,12 @@ NextPar:
     ''' the device into the configuration.
     ''' </summary>
     Private Sub Read()
-        Dim conf As Configuration = Nothing
+        Dim conf As Configuration = ActDevice.Configuration
         Dim i As Integer
         Dim par As Parameter
 
         LblStatus.Text = My.Resources.Messages.ReadingSlave & " " & Settings.Instance.ID
         LblStatus.Refresh()
-
-        If TypeOf ActDevice Is DeviceFamily2 Then
-            conf = DirectCast(ActDevice, DeviceFamily2).Configuration
-        ElseIf TypeOf ActDevice Is DeviceFamily1 Then
-            conf = DirectCast(ActDevice, DeviceFamily1).Configuration
-        End If
 
         If myModbus.ReadParameters AndAlso myModbus.ReadSetPoints Then
             For i = 0 To ActDevice.Parameters.Count - 1

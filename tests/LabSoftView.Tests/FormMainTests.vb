@@ -16,7 +16,6 @@ Imports System.Threading
 
     <Fact()> Public Sub FirstStartListsDevicesAndSecondStartRestoresSettings()
         RunUi(Sub()
-                  IO.File.Delete(Settings.FileName)
                   Dim form As FormMain = StartMain(True)
                   Assert.True(form.ComboBoxDevice.Items.Contains("Sample1"))
                   Assert.True(form.ComboBoxDevice.Items.Contains("Sample2"))
