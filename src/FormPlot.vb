@@ -6,9 +6,14 @@ Imports ZedGraph
 Public Class FormPlot
 
     ''' <summary>
-    ''' FormMain passes data to AddData only while this is True. BttnPause toggles it.
+    ''' FormMain passes data to AddData only while this is True. BttnPause toggles it; closing
+    ''' the window clears it.
     ''' </summary>
     Public Running As Boolean = True
+
+    Private Sub FormPlot_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+        Running = False
+    End Sub
 
     Private Sub FormPlot_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Dim pane As GraphPane = ZedPlot.GraphPane

@@ -172,6 +172,11 @@ Imports System.Threading
                   editors(3).Text = "9"
                   CallPrivate(form, "ParText_Validating", editors(3), New ComponentModel.CancelEventArgs)
                   Assert.Contains("103=9", inst.TakeWrites())
+
+                  plot.Close()
+                  inst.SetWord(300, 330)
+                  Pump(2500)
+                  Assert.Equal("33.0", DirectCast(Field(form, "ProcValueLabels"), Label())(0).Text)
                   form.ChkReadProc.Checked = False
               End Sub, DialogResult.Yes)
     End Sub
