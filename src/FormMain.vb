@@ -318,7 +318,12 @@ Public Class FormMain
                             CType(ParCombos(cont), ComboBox).SelectedIndex = DirectCast(ActDevice, DeviceFamily1).Configuration(i)
                         End If
                     Catch ex As Exception
-                        CType(ParCombos(cont), ComboBox).Text = DirectCast(ActDevice, DeviceFamily2).FormatPar(par, par.DefaultValue)
+                        ' A stored value outside the list (family 1) shows the default instead.
+                        If TypeOf ActDevice Is DeviceFamily2 Then
+                            CType(ParCombos(cont), ComboBox).Text = DirectCast(ActDevice, DeviceFamily2).FormatPar(par, par.DefaultValue)
+                        Else
+                            CType(ParCombos(cont), ComboBox).Text = DirectCast(ActDevice, DeviceFamily1).FormatPar(par, par.DefaultValue)
+                        End If
                     End Try
 
                     ' Hooked after the initial value is set, so filling the combo does not raise
@@ -380,6 +385,7 @@ Public Class FormMain
                 Else
                     picgr.DrawString(par.Name, fontDiff, enabledBrush, 0, 2)
                 End If
+                picgr.Dispose()
 
                 ParPictures(cont).SizeMode = PictureBoxSizeMode.AutoSize
             End If
@@ -401,6 +407,7 @@ Public Class FormMain
 
         nonEnabledBrush.Dispose()
         enabledBrush.Dispose()
+        fontDiff.Dispose()
 
     End Sub
 
@@ -665,9 +672,10 @@ NextPar:
                     spIndex = spIndex + 1
                 End If
             Next
+            LblStatus.Text = My.Resources.Messages.Status_colon_SuccessfulWrite
+        Else
+            LblStatus.Text = My.Resources.Messages.Status_colon_ReadError
         End If
-
-        LblStatus.Text = My.Resources.Messages.Status_colon_SuccessfulWrite
     End Sub
 
     ''' <summary>
@@ -1008,8 +1016,8 @@ NextPar:
                 Read()
             Else
                 GroupCommunication.Enabled = True
-                'Enable all toolbar
-                ToolStripMain.Enabled = True
+                'Enable all toolbar, unless continuous reading runs
+                ToolStripMain.Enabled = Not ChkReadProc.Checked
                 Me.Cursor = Cursors.Default
                 Exit Sub
             End If
@@ -1029,7 +1037,7 @@ NextPar:
         End If
 
         GroupCommunication.Enabled = True
-        ToolStripMain.Enabled = True
+        ToolStripMain.Enabled = Not ChkReadProc.Checked
         Me.Cursor = Cursors.Default
 
         RefreshData()
@@ -1047,8 +1055,8 @@ NextPar:
                 Write()
             Else
                 GroupCommunication.Enabled = True
-                'Enable all toolbar
-                ToolStripMain.Enabled = True
+                'Enable all toolbar, unless continuous reading runs
+                ToolStripMain.Enabled = Not ChkReadProc.Checked
                 Me.Cursor = Cursors.Default
 
                 Exit Sub
@@ -1081,8 +1089,8 @@ NextPar:
         Next
 
         GroupCommunication.Enabled = True
-        'Enable all toolbar
-        ToolStripMain.Enabled = True
+        'Enable all toolbar, unless continuous reading runs
+        ToolStripMain.Enabled = Not ChkReadProc.Checked
         Me.Cursor = Cursors.Default
 
     End Sub
@@ -1451,7 +1459,7 @@ NextPar:
     ''' Restores the controls that BttnPlot_Click disabled.
     ''' </summary>
     Private Sub plotClose(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles frmPlot.FormClosed
-        Me.ToolStripMain.Enabled = True
+        Me.ToolStripMain.Enabled = Not Me.ChkReadProc.Checked
         frmPlot.Dispose()
         Me.BttnPlot.Enabled = True
         Me.ChkReadProc.Enabled = True
@@ -1523,6 +1531,8 @@ NextPar:
 
         formGraphics.ReleaseHdc(hdcSource)
         myBitmapGraph.ReleaseHdc(hdcImage)
+        formGraphics.Dispose()
+        myBitmapGraph.Dispose()
         Return myBitmap
     End Function
 

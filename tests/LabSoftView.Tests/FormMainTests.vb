@@ -69,6 +69,7 @@ Imports System.Threading
         inst.SetWord(1, 1)
         inst.SetWord(106, 1)
         inst.SetWord(201, 555)
+        inst.SetWord(100, 5)
         RunUi(Sub()
                   Dim form As FormMain = StartMain(True)
                   ChooseDevice(form, "Sample1")
@@ -88,7 +89,17 @@ Imports System.Threading
                   Assert.Equal(Color.Lime, labels(6).BackColor)
                   Assert.NotEqual(Color.Lime, labels(5).BackColor)
                   Assert.NotEqual(Color.Lime, labels(7).BackColor)
+
+                  ' After a resize, a list index beyond the items is laid out as the default item.
+                  form.Size = New Size(1000, 700)
+                  CallPrivate(form, "FormMain_ResizeEnd", form, EventArgs.Empty)
+                  Assert.Equal(dev.Parameters(0).Items(0).Text, DirectCast(Field(form, "ParCombos"), Control())(0).Text)
+
+                  form.ToolStripComboID.SelectedIndex = 1
+                  CallPrivate(form, "Write")
+                  Assert.Equal(Global.LabSoftView.My.Resources.Messages.Status_colon_ReadError, form.LblStatus.Text)
               End Sub)
+        inst.SetWord(100, 0)
     End Sub
 
     <Fact()> Public Sub WriteClearsTheMarksOfSetPointsAfterAHiddenOne()
