@@ -247,19 +247,19 @@ Public Class FormMain
         Dim cont As Integer = 0
         Dim par As Parameter
         Dim indPicBox As Integer
-        Dim fontDiff As System.Drawing.Font
-        Dim nonEnabledBrush As System.Drawing.SolidBrush
+        Dim nameFont As System.Drawing.Font
         Dim enabledBrush As System.Drawing.SolidBrush
+        Dim disabledBrush As System.Drawing.SolidBrush
         Dim picgr As System.Drawing.Graphics
 
         If ActDevice Is Nothing Then Exit Sub
 
         ' Black is used to draw editable parameter names and gray for read-only or undefined ones
         ' (see the test before DrawString).
-        nonEnabledBrush = New System.Drawing.SolidBrush(System.Drawing.Color.Black)
-        enabledBrush = New System.Drawing.SolidBrush(System.Drawing.Color.Gray)
+        enabledBrush = New System.Drawing.SolidBrush(System.Drawing.Color.Black)
+        disabledBrush = New System.Drawing.SolidBrush(System.Drawing.Color.Gray)
 
-        fontDiff = New System.Drawing.Font(ComboPar01.Font.FontFamily, 17, System.Drawing.FontStyle.Regular)
+        nameFont = New System.Drawing.Font(ComboPar01.Font.FontFamily, 17, System.Drawing.FontStyle.Regular)
 
         GroupParameters.Controls.Clear()
         ' Width is reset to fit one column. It grows below as more columns are started.
@@ -381,9 +381,9 @@ Public Class FormMain
                 picgr = Graphics.FromImage(ParPictures(cont).Image)
                 picgr.TextRenderingHint = System.Drawing.Text.TextRenderingHint.SystemDefault
                 If par.IsReadOnly = False And par.Type <> Parameter.ParType.Undefined Then
-                    picgr.DrawString(par.Name, fontDiff, nonEnabledBrush, 0, 2)
+                    picgr.DrawString(par.Name, nameFont, enabledBrush, 0, 2)
                 Else
-                    picgr.DrawString(par.Name, fontDiff, enabledBrush, 0, 2)
+                    picgr.DrawString(par.Name, nameFont, disabledBrush, 0, 2)
                 End If
                 picgr.Dispose()
 
@@ -405,9 +405,9 @@ Public Class FormMain
             cont = cont + 1
         Next i
 
-        nonEnabledBrush.Dispose()
         enabledBrush.Dispose()
-        fontDiff.Dispose()
+        disabledBrush.Dispose()
+        nameFont.Dispose()
 
     End Sub
 
@@ -816,16 +816,16 @@ NextPar:
         Dim fileExtension As String
         Dim fInfo As System.IO.FileInfo()
         Dim j, i As Integer
-        Dim locForm As Rectangle
-        Dim File As String
-        Dim numMem As Integer
+        Dim screenBounds As Rectangle
+        Dim baudName As String
+        Dim comNumber As Integer
 
         ' The saved size is used only when both stored dimensions are positive. The form is then
         ' centred, e.g. a screen of 1920x1080 and a size of 800x600 put it at (560, 240).
         If Not (Settings.Instance.Size Is Nothing) AndAlso (Settings.Instance.Size.Length > 1) AndAlso (Settings.Instance.Size(0) > 0) AndAlso (Settings.Instance.Size(1) > 0) Then
             Me.Size = New Size(Settings.Instance.Size(0), Settings.Instance.Size(1))
-            locForm = System.Windows.Forms.Screen.GetBounds(Me.Location)
-            Me.Location = New Point((locForm.Width - Me.Size.Width) \ 2, (locForm.Height - Me.Size.Height) \ 2)
+            screenBounds = System.Windows.Forms.Screen.GetBounds(Me.Location)
+            Me.Location = New Point((screenBounds.Width - Me.Size.Width) \ 2, (screenBounds.Height - Me.Size.Height) \ 2)
         End If
 
         LblStatus.Text = My.Resources.Messages.Status_colon_Ready
@@ -886,15 +886,15 @@ NextPar:
         End If
 
         'Fill the Combo Serial Port
-        For numMem = 1 To 32
-            ToolStripComboSerial.Items.Add("COM" & numMem.ToString)
+        For comNumber = 1 To 32
+            ToolStripComboSerial.Items.Add("COM" & comNumber.ToString)
         Next
         ToolStripComboSerial.SelectedIndex = Settings.Instance.COM - 1
 
         'Fill the Baudrate
         Dim aBaud() As String = [Enum].GetNames(GetType(ProtocolSettings.ProtocolBaudrate))
-        For Each File In aBaud
-            ToolStripComboBaudRate.Items.Add(File.Split("_"c)(1))
+        For Each baudName In aBaud
+            ToolStripComboBaudRate.Items.Add(baudName.Split("_"c)(1))
         Next
         ToolStripComboBaudRate.SelectedIndex = Settings.Instance.BaudRate
 
@@ -1127,7 +1127,7 @@ NextPar:
     ''' processes, columns 0 and 1 hold process 0, and columns 4 and 5 hold process 2.
     ''' </summary>
     Private Sub TimerProc_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerProc.Tick
-        Dim path As String = ""
+        Dim valueText As String = ""
         Dim val16 As Integer
         Dim pro As Process
         Dim arr(0, (ActDevice.Processes.Count * 2) - 1) As Double
@@ -1136,12 +1136,12 @@ NextPar:
             pro = ActDevice.Processes(i)
             val16 = myModbus.GetWordModbus(pro.ModbusAddress)
             If TypeOf ActDevice Is DeviceFamily2 Then
-                path = DirectCast(ActDevice, DeviceFamily2).FormatProcess(pro, val16)
+                valueText = DirectCast(ActDevice, DeviceFamily2).FormatProcess(pro, val16)
             ElseIf TypeOf ActDevice Is DeviceFamily1 Then
                 ' Family 1 formats process values with its set point formatter.
-                path = DirectCast(ActDevice, DeviceFamily1).FormatSetPoint(val16)
+                valueText = DirectCast(ActDevice, DeviceFamily1).FormatSetPoint(val16)
             End If
-            ProcValueLabels(i).Text = path
+            ProcValueLabels(i).Text = valueText
 
             'Scrivi valore in arr
             If Not (frmPlot Is Nothing) Then
@@ -1151,7 +1151,7 @@ NextPar:
                 ' instead of the parsed text.
                 If val16 < 32767 AndAlso val16 > -32767 Then
                     ' Parses the formatted display text with the current culture.
-                    arr(0, (i * 2) + 1) = CSng(path)
+                    arr(0, (i * 2) + 1) = CSng(valueText)
                 Else : arr(0, (i * 2) + 1) = 1.79E+308
                 End If
             End If
@@ -1233,7 +1233,7 @@ NextPar:
     ''' Application.Restart, so the new process starts with the chosen culture. An unknown sender
     ''' falls back to English.
     ''' </summary>
-    Private Sub EnglishMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DeutschMenuItem.Click, EnglishMenuItem.Click, ItalianoMenuItem.Click
+    Private Sub LanguageMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DeutschMenuItem.Click, EnglishMenuItem.Click, ItalianoMenuItem.Click
         Select Case DirectCast(sender, ToolStripMenuItem).Name
             Case "EnglishMenuItem"
                 If Settings.Instance.Language <> Settings.LanguageEnum.English Then
@@ -1273,7 +1273,7 @@ NextPar:
     End Sub
 
 #Region "Resize and Size Changed"
-    Private resw As Boolean
+    Private resized As Boolean
     'FormSizeChanged
     Private Sub FormMain_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.SizeChanged
         ' The size is stored only while the form is visible. FormMain_Load applies the saved size
@@ -1281,22 +1281,22 @@ NextPar:
         If Me.Visible Then Settings.Instance.Size = New Integer(1) {Me.Size.Width, Me.Size.Height}
         ' Marks a real size change, so ResizeEnd lays out again. A plain move clears the mark in
         ' FormMain_Move.
-        resw = True
+        resized = True
     End Sub
 
-    Private resM As Boolean
+    Private maximized As Boolean
     Private Sub FormMain_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
         'recompute Location to set labels
         'Maximized
         If Me.WindowState = FormWindowState.Maximized Then
             LayoutParameters()
             LayoutSetPoints()
-            resM = True
+            maximized = True
         End If
-        If Me.WindowState = FormWindowState.Normal And resM = True Then
+        If Me.WindowState = FormWindowState.Normal And maximized = True Then
             LayoutParameters()
             LayoutSetPoints()
-            resM = False
+            maximized = False
         End If
     End Sub
 
@@ -1305,15 +1305,15 @@ NextPar:
     End Sub
 
     Private Sub FormMain_ResizeEnd(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.ResizeEnd
-        If resw = True Then
+        If resized = True Then
             LayoutParameters()
             LayoutSetPoints()
-            resw = False
+            resized = False
         End If
     End Sub
 
     Private Sub FormMain_Move(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Move
-        resw = False
+        resized = False
     End Sub
 
 #End Region
