@@ -226,7 +226,7 @@ Public Class FormMain
                 SP_Labels(indVisSetPoint).Font = ComboPar01.Font
                 ' The label takes the rest of the group width, minus 5 px.
                 SP_Labels(indVisSetPoint).Size = New Size(GroupSetPoints.Size.Width - locLbl.X - 5, 18)
-                SP_Labels(indVisSetPoint).Text = DirectCast(ActDevice.SetPoints(i), SetPoint).Name
+                SP_Labels(indVisSetPoint).Text = sp.Name
                 GroupSetPoints.Controls.Add(SP_Labels(indVisSetPoint))
 
                 indVisSetPoint = indVisSetPoint + 1
@@ -246,7 +246,6 @@ Public Class FormMain
         Dim locPic As Point = PicturePar01.Location
         Dim cont As Integer = 0
         Dim par As Parameter
-        Dim indPicBox As Integer
         Dim nameFont As System.Drawing.Font
         Dim enabledBrush As System.Drawing.SolidBrush
         Dim disabledBrush As System.Drawing.SolidBrush
@@ -290,7 +289,7 @@ Public Class FormMain
             BindTooltip(ParLabels(cont), i)
             ' Editable only when the parameter is writable and has a defined type. The editor and
             ' picture use the same rule.
-            ParLabels(cont).Enabled = IIf(par.IsReadOnly = False And par.Type <> Parameter.ParType.Undefined, True, False)
+            ParLabels(cont).Enabled = (par.IsReadOnly = False And par.Type <> Parameter.ParType.Undefined)
             GroupParameters.Controls.Add(ParLabels(cont))
 
             If par.Type = Parameter.ParType.MultiType Then
@@ -306,23 +305,23 @@ Public Class FormMain
                     Dim combo As New ComboBox
 
                     ParCombos(cont) = combo
-                    CType(ParCombos(cont), ComboBox).DropDownStyle = ComboBoxStyle.DropDownList
-                    CType(ParCombos(cont), ComboBox).Items.AddRange(par.ParListArr)
+                    combo.DropDownStyle = ComboBoxStyle.DropDownList
+                    combo.Items.AddRange(par.ParListArr)
                     Try
                         If TypeOf ActDevice Is DeviceFamily2 Then
-                            CType(ParCombos(cont), ComboBox).Text = DirectCast(ActDevice, DeviceFamily2).FormatPar( _
+                            combo.Text = DirectCast(ActDevice, DeviceFamily2).FormatPar( _
                              par, DirectCast(ActDevice, DeviceFamily2).Configuration(i))
                         ElseIf TypeOf ActDevice Is DeviceFamily1 Then
                             ' Family 1 stores the list position itself, so the stored value is the
                             ' item index.
-                            CType(ParCombos(cont), ComboBox).SelectedIndex = DirectCast(ActDevice, DeviceFamily1).Configuration(i)
+                            combo.SelectedIndex = DirectCast(ActDevice, DeviceFamily1).Configuration(i)
                         End If
                     Catch ex As Exception
                         ' A stored value outside the list (family 1) shows the default instead.
                         If TypeOf ActDevice Is DeviceFamily2 Then
-                            CType(ParCombos(cont), ComboBox).Text = DirectCast(ActDevice, DeviceFamily2).FormatPar(par, par.DefaultValue)
+                            combo.Text = DirectCast(ActDevice, DeviceFamily2).FormatPar(par, par.DefaultValue)
                         Else
-                            CType(ParCombos(cont), ComboBox).Text = DirectCast(ActDevice, DeviceFamily1).FormatPar(par, par.DefaultValue)
+                            combo.Text = DirectCast(ActDevice, DeviceFamily1).FormatPar(par, par.DefaultValue)
                         End If
                     End Try
 
@@ -365,14 +364,14 @@ Public Class FormMain
             ' Tag holds the model index that RefreshData reads back.
             ParCombos(cont).Tag = i
             BindTooltip(ParCombos(cont), i)
-            ParCombos(cont).Enabled = IIf(par.IsReadOnly = False And par.Type <> Parameter.ParType.Undefined, True, False)
+            ParCombos(cont).Enabled = (par.IsReadOnly = False And par.Type <> Parameter.ParType.Undefined)
             GroupParameters.Controls.Add(ParCombos(cont))
 
             ParPictures(cont) = New PictureBox
             ParPictures(cont).Location = locPic
             locPic = New Point(ParPictures(cont).Location.X, locLbl.Y)
-            If Not (DirectCast(ActDevice.Parameters(i), Parameter).Bitmap Is Nothing) Then
-                ParPictures(cont).Image = DirectCast(ActDevice.Parameters(i), Parameter).Bitmap
+            If Not (par.Bitmap Is Nothing) Then
+                ParPictures(cont).Image = par.Bitmap
                 ParPictures(cont).SizeMode = PictureBoxSizeMode.AutoSize
             Else
                 ' Without a bitmap, the parameter name is drawn into a 65 px wide image as tall as
@@ -391,7 +390,7 @@ Public Class FormMain
             End If
 
             BindTooltip(ParPictures(cont), i)
-            ParPictures(cont).Enabled = IIf(par.IsReadOnly = False And par.Type <> Parameter.ParType.Undefined, True, False)
+            ParPictures(cont).Enabled = (par.IsReadOnly = False And par.Type <> Parameter.ParType.Undefined)
             GroupParameters.Controls.Add(ParPictures(cont))
 
             'Group needs to be a little higher
@@ -477,7 +476,6 @@ Public Class FormMain
         Dim parIndex As Integer
         Dim spIndex As Integer
         Dim cont As Integer
-        Dim ctrlSender As Control
         Dim par As Parameter
         Dim sp As SetPoint
 
@@ -489,12 +487,11 @@ Public Class FormMain
             parIndex = ParCombos(cont).Tag
             par = ActDevice.Parameters(parIndex)
             If par.Type <> Parameter.ParType.Undefined Then
-                ctrlSender = ParCombos(cont)
                 'Common Actions
                 If TypeOf ActDevice Is DeviceFamily2 Then
-                    ctrlSender.Text = DirectCast(ActDevice, DeviceFamily2).FormatPar(par, DirectCast(ActDevice, DeviceFamily2).Configuration(parIndex))
+                    ParCombos(cont).Text = DirectCast(ActDevice, DeviceFamily2).FormatPar(par, DirectCast(ActDevice, DeviceFamily2).Configuration(parIndex))
                 ElseIf TypeOf ActDevice Is DeviceFamily1 Then
-                    ctrlSender.Text = DirectCast(ActDevice, DeviceFamily1).FormatPar(par, DirectCast(ActDevice, DeviceFamily1).Configuration(parIndex))
+                    ParCombos(cont).Text = DirectCast(ActDevice, DeviceFamily1).FormatPar(par, DirectCast(ActDevice, DeviceFamily1).Configuration(parIndex))
                 End If
             End If
         Next
@@ -503,11 +500,10 @@ Public Class FormMain
         For cont = 0 To SP_Text.Length - 1
             spIndex = SP_Text(cont).Tag
             If TypeOf ActDevice Is DeviceFamily2 Then
-                sp = DirectCast(ActDevice, DeviceFamily2).SetPoints(spIndex)
+                sp = ActDevice.SetPoints(spIndex)
                 SP_Text(cont).Text = DirectCast(ActDevice, DeviceFamily2).FormatSetPoint(sp, _
                    DirectCast(ActDevice, DeviceFamily2).Configuration.SetPoints(spIndex))
             ElseIf TypeOf ActDevice Is DeviceFamily1 Then
-                sp = DirectCast(ActDevice, DeviceFamily1).SetPoints(spIndex)
                 SP_Text(cont).Text = DirectCast(ActDevice, DeviceFamily1).FormatSetPoint(DirectCast(ActDevice, DeviceFamily1).Configuration.SetPoints(spIndex))
             End If
         Next
@@ -531,7 +527,7 @@ Public Class FormMain
         ' Parameters beyond the end of ToolTips get no tooltip. ToolTips is matched to parameters
         ' by position.
         If indPar < 0 OrElse indPar >= ActDevice.ToolTips.Count Then Exit Sub
-        ToolTipParam.SetToolTip(control, DirectCast(ActDevice.ToolTips(indPar), Tooltip).Text)
+        ToolTipParam.SetToolTip(control, ActDevice.ToolTips(indPar).Text)
     End Sub
 
     Private Function Autobaudrate() As Boolean
@@ -696,7 +692,7 @@ NextPar:
                 If par.Type <> Parameter.ParType.Undefined Then conf(i) = myModbus.GetWordModbus(par.ModbusAddress)
             Next
             For i = 0 To ActDevice.SetPoints.Count - 1
-                conf.SetPoints(i) = myModbus.GetWordModbus(DirectCast(ActDevice.SetPoints(i), SetPoint).ModbusAddress)
+                conf.SetPoints(i) = myModbus.GetWordModbus(ActDevice.SetPoints(i).ModbusAddress)
             Next
             LblStatus.Text = My.Resources.Messages.Status_colon_SuccessfulRead
         Else
@@ -780,7 +776,7 @@ NextPar:
 
         For i = 0 To ActDevice.IdWords.Count - 1
             devVal = myModbus.DevTypeRead(i)(0)
-            val = DirectCast(ActDevice.IdWords(i), IdWord).Value
+            val = ActDevice.IdWords(i).Value
             If val <> devVal Then
                 If val = 360 And devVal = 290 Then Return True
                 MsgBox(My.Resources.Messages.Warning_colon_SelDeviceNotCorr & ".", MsgBoxStyle.OkOnly, Application.ProductName)
@@ -815,7 +811,7 @@ NextPar:
         Dim dirInfo As System.IO.DirectoryInfo
         Dim fileExtension As String
         Dim fInfo As System.IO.FileInfo()
-        Dim j, i As Integer
+        Dim j As Integer
         Dim screenBounds As Rectangle
         Dim baudName As String
         Dim comNumber As Integer
@@ -839,7 +835,6 @@ NextPar:
 
         'Fill the combo box
         dirInfo = New System.IO.DirectoryInfo(DevicePath)
-        fileExtension = ""
         fInfo = dirInfo.GetFiles
         ComboBoxDevice.Items.Clear()
         For j = 0 To fInfo.Length - 1
@@ -940,7 +935,6 @@ NextPar:
     ''' </summary>
     Private Sub FormMain_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         Dim res As MsgBoxResult
-        Dim res2 As MsgBoxResult
 
         If TypeOf (ActDevice) Is DeviceFamily2 Then
             If DirectCast(ActDevice, DeviceFamily2).Configuration.Modified Then
@@ -969,21 +963,21 @@ NextPar:
         ElseIf TypeOf ActDevice Is DeviceFamily1 Then
             If DirectCast(ActDevice, DeviceFamily1).Configuration.Modified Then
                 If System.IO.File.Exists(Settings.Instance.LastConfiguration) Then
-                    res2 = MsgBox(My.Resources.Messages.SaveChangesIn & " " & Settings.Instance.LastConfiguration & "?", MsgBoxStyle.YesNoCancel, Application.ProductName)
-                    If res2 = MsgBoxResult.Yes Then
+                    res = MsgBox(My.Resources.Messages.SaveChangesIn & " " & Settings.Instance.LastConfiguration & "?", MsgBoxStyle.YesNoCancel, Application.ProductName)
+                    If res = MsgBoxResult.Yes Then
                         Save(Settings.Instance.LastConfiguration)
-                    ElseIf res2 = MsgBoxResult.Cancel Then
+                    ElseIf res = MsgBoxResult.Cancel Then
                         e.Cancel = True
                         Exit Sub
                     End If
                 Else
-                    res2 = MsgBox(My.Resources.Messages.SaveChangesInActualConfiguration & "?", MsgBoxStyle.YesNoCancel, Application.ProductName)
-                    If res2 = MsgBoxResult.Yes Then
+                    res = MsgBox(My.Resources.Messages.SaveChangesInActualConfiguration & "?", MsgBoxStyle.YesNoCancel, Application.ProductName)
+                    If res = MsgBoxResult.Yes Then
                         SaveFileDialog.Filter = "Configurations (*.atr)|*.atr"
                         If SaveFileDialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
                             Save(SaveFileDialog.FileName)
                         End If
-                    ElseIf res2 = MsgBoxResult.Cancel Then
+                    ElseIf res = MsgBoxResult.Cancel Then
                         e.Cancel = True
                         Exit Sub
                     End If
@@ -1082,7 +1076,7 @@ NextPar:
 
         For i As Integer = 0 To SP_Labels.Length - 1
             'Remove the background color only if visible
-            If DirectCast(ActDevice.SetPoints(SP_Text(i).Tag), SetPoint).Visible = True Then
+            If ActDevice.SetPoints(SP_Text(i).Tag).Visible = True Then
                 SP_Labels(i).BackColor = LblPar01.BackColor
             Else : Exit For
             End If
@@ -1319,11 +1313,9 @@ NextPar:
 #End Region
 
     Private Sub ToolStripComboSerial_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripComboSerial.SelectedIndexChanged
-        Dim mySettings As Settings = Settings.Instance
         ' Combo index 0 is COM1.
-        mySettings.COM = ToolStripComboSerial.SelectedIndex + 1
-        myModbus.COM = mySettings.COM
-        mySettings = Nothing
+        Settings.Instance.COM = ToolStripComboSerial.SelectedIndex + 1
+        myModbus.COM = Settings.Instance.COM
     End Sub
 
     Private Sub ToolStripComboID_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripComboID.SelectedIndexChanged
@@ -1433,7 +1425,7 @@ NextPar:
     Private Sub SP_Text_Validating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs)
         Dim txt As TextBox = sender
         Dim index As Integer = txt.Tag
-        Dim sp As SetPoint = DirectCast(ActDevice.SetPoints(index), SetPoint)
+        Dim sp As SetPoint = ActDevice.SetPoints(index)
 
         'Force every time a refresh
         If TypeOf ActDevice Is DeviceFamily2 Then
