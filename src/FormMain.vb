@@ -1143,7 +1143,7 @@ NextPar:
 
                 ' Raw words outside the open range -32767..32767 are sent to the plot as 1.79E+308
                 ' instead of the parsed text.
-                If val16 < 32767 AndAlso val16 > -32767 Then
+                If val16 < Short.MaxValue AndAlso val16 > -Short.MaxValue Then
                     ' Parses the formatted display text with the current culture.
                     arr(0, (i * 2) + 1) = CSng(valueText)
                 Else : arr(0, (i * 2) + 1) = 1.79E+308
@@ -1438,9 +1438,9 @@ NextPar:
     End Sub
 
     Private Sub Combo_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
-        ' Enter (13) moves focus to the next control, which also raises Validating on set point
+        ' Enter moves focus to the next control, which also raises Validating on set point
         ' boxes. Handled stops the default Enter handling.
-        If (Asc(e.KeyChar) = 13) Then
+        If e.KeyChar = ControlChars.Cr Then
             ' The focus moves to the next control on the Enter key press.
             Me.SelectNextControl(DirectCast(sender, Control), True, True, True, True)
             e.Handled = True
@@ -1542,7 +1542,7 @@ NextPar:
 
     'BitBlt parameters - for details see http://msdn2.microsoft.com/en-us/library/ms532278(VS.85).aspx 
     'SRCCOPY flag means copy source bitmap to destination bitmap 
-    Const SRCCOPY As Integer = 13369376
+    Const SRCCOPY As Integer = &HCC0020
 #End Region
 
 

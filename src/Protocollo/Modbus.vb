@@ -123,7 +123,7 @@ Namespace Global.Protocollo
             If Exchange(COM, BaudRate, BuildReadFrame(SlaveID, address, count), 5 + 2 * count, reply) <> TestResult.OK Then Return False
             For i As Integer = 0 To count - 1
                 v = reply(3 + 2 * i) * 256 + reply(4 + 2 * i)
-                If v > 32767 Then v -= 65536
+                If v > Short.MaxValue Then v -= 65536
                 words(address + i) = CShort(v)
             Next
             Return True
