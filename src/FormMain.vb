@@ -787,7 +787,7 @@ NextPar:
         Return True
     End Function
 
-    Private Sub UpdateLanguageCombo()
+    Private Sub UpdateLanguageMenu()
         Select Case Settings.Instance.Language
             Case Settings.LanguageEnum.Deutsch
                 EnglishMenuItem.Checked = False
@@ -1219,7 +1219,7 @@ NextPar:
     End Sub
 
     Private Sub LanguageToolStripMenuItem_DropDownOpening(ByVal sender As Object, ByVal e As System.EventArgs) Handles LanguageToolStripMenuItem.DropDownOpening
-        UpdateLanguageCombo()
+        UpdateLanguageMenu()
     End Sub
 
     ''' <summary>
